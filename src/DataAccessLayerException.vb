@@ -1,0 +1,30 @@
+''' <summary>
+''' Exception thrown by Data Access Layer (DAL).
+''' </summary>
+Public Class DataAccessLayerException
+	Inherits Exception
+
+	''' <summary>
+	''' Default ctor.
+	''' </summary>
+	Public Sub New()
+	End Sub
+
+	''' <summary>
+	''' Ctor with a custom error message.
+	''' </summary>
+	''' <param name="message">The error message.</param>
+	Public Sub New(message As String)
+		MyBase.New(message)
+	End Sub
+
+	''' <summary>
+	''' Ctor with a custom error message and an inner exception.
+	''' </summary>
+	''' <param name="message">The error message.</param>
+	''' <param name="innerException">The inner exception.</param>
+	Public Sub New(message As String, innerException As Exception)
+		MyBase.New(message, innerException)
+	End Sub
+
+End Class
