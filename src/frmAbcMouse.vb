@@ -87,7 +87,7 @@ Public Class frmAbcMouse
 
         ' Go ahead and check the version of this extra against the version of the database for compatibility
         ' Abort if version doesn't match.
-        If (ver.ToString() < AbcShared.MinVersion) Then
+        If (ver < New Version(AbcShared.MinVersion)) Then
             MessageBox.Show("You must Update Zalnevel before you can use the ABC Mouse Extra!" & vbNewLine & vbNewLine & "Your installment of Zalnevel does not meet the ""ABC Mouse Extra"" minimum version requirement: " & AbcShared.MinVersion & "." & vbNewLine & vbNewLine & "Please use the ""Utilities \ Check for Online Update"" menu item in Zalnevel to update to the latest version.", "ABC Mouse Extra", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Close()
             Exit Sub
