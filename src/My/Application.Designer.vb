@@ -32,9 +32,9 @@ Namespace My
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>  _
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.AbcMouse.frmAbcMouse
-            ' Under Mono a main form that closes itself in Load is still shown, its Shown handler
-            ' still runs and the message loop never ends; the program ends when the form closes.
-            AddHandler Me.MainForm.FormClosed, Sub() Global.System.Environment.Exit(0)
+            ' Under Mono a main form that closes itself in Load is still shown, its Shown handler still
+            ' runs and the message loop never ends: the program ends there, as it does on Windows.
+            AddHandler Me.MainForm.Load, Sub(sender, e) If DirectCast(sender, Global.System.Windows.Forms.Form).IsDisposed Then Global.System.Environment.Exit(0)
         End Sub
     End Class
 End Namespace

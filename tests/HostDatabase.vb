@@ -1,0 +1,45 @@
+Imports System.IO
+Imports System.Reflection
+
+''' <summary>
+''' The host database stand-in on a free port of this machine, on a fresh copy of the sample data;
+''' the program's DatabaseHelper points at it.
+''' </summary>
+Friend NotInheritable Class HostDatabase
+    Implements IDisposable
+
+    Private ReadOnly _file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".db")
+    Private ReadOnly _server As Process
+    Public ReadOnly ConnectionString As String
+
+    Public Sub New()
+        Dim dll = GetType(HostDatabase).Assembly.GetCustomAttributes(Of AssemblyMetadataAttribute)().First(Function(a) a.Key = "ZalnevelDb").Value
+        Dim port = FreePort()
+        _server = Process.Start(New ProcessStartInfo("dotnet", """" & dll & """ " & port & " """ & _file & """") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True})
+        _server.StandardOutput.ReadLine()
+        ConnectionString = "Data Source=127.0.0.1," & port & ";Initial Catalog=Zalnevel;User ID=sa;Password=x"
+        DatabaseHelper.DatabaseConnection = ConnectionString
+    End Sub
+
+    ''' <summary>
+    ''' Runs SQL text with parameters through the program's own data layer.
+    ''' </summary>
+    Public Function Run(sql As String, ParamArray parameters As Object()) As DataTable
+        Using db As New SqlDataAccessLayer()
+            db.CreateConnection(ConnectionString)
+            db.Query = sql
+            For i = 0 To parameters.Length - 1 Step 2
+                db.AddParameter(CStr(parameters(i)), parameters(i + 1))
+            Next
+            Return db.ExecuteDataTable()
+        End Using
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _server.Kill()
+        _server.WaitForExit()
+        File.Delete(_file)
+    End Sub
+
+End Class
