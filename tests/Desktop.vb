@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Reflection
 
 ''' <summary>
 ''' Starts the built program as the host does and looks at the windows it shows on the X display.
@@ -46,6 +47,17 @@ Friend Module Desktop
             p.WaitForExit()
             Return output
         End Using
+    End Function
+
+    ''' <summary>
+    ''' Starts a stand-in of stubs/ with dotnet and waits for the line that says it listens.
+    ''' </summary>
+    Friend Function StartStandIn(name As String, ParamArray args As Object()) As Process
+        Dim dll = GetType(Desktop).Assembly.GetCustomAttributes(Of AssemblyMetadataAttribute)().First(Function(a) a.Key = name).Value
+        Dim server = Process.Start(New ProcessStartInfo("dotnet", String.Join(" ", New Object() {dll}.Concat(args).Select(Function(a) """" & a.ToString() & """"))) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True})
+        server.StandardOutput.ReadLine()
+        Return server
     End Function
 
     Friend Function FreePort() As Integer

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 
 ''' <summary>
 ''' The host database stand-in on a free port of this machine, on a fresh copy of the sample data;
@@ -13,11 +12,8 @@ Friend NotInheritable Class HostDatabase
     Public ReadOnly ConnectionString As String
 
     Public Sub New()
-        Dim dll = GetType(HostDatabase).Assembly.GetCustomAttributes(Of AssemblyMetadataAttribute)().First(Function(a) a.Key = "ZalnevelDb").Value
         Dim port = FreePort()
-        _server = Process.Start(New ProcessStartInfo("dotnet", """" & dll & """ " & port & " """ & _file & """") With {
-            .UseShellExecute = False, .RedirectStandardOutput = True})
-        _server.StandardOutput.ReadLine()
+        _server = StartStandIn("ZalnevelDb", port, _file)
         ConnectionString = "Data Source=127.0.0.1," & port & ";Initial Catalog=Zalnevel;User ID=sa;Password=x"
         DatabaseHelper.DatabaseConnection = ConnectionString
     End Sub

@@ -38,7 +38,7 @@ Public Class SelectionJobsTests
                 f.Show()
                 Assert.Equal("Select Classrooms For: Elm Street", f.Text)
                 Dim names = DirectCast(f.DataGridClassrooms.DataSource, BindingList(Of ClassroomInfoShort)).Select(Function(c) c.ClassroomName)
-                Assert.Equal({"Bluebirds", "Red Robins", "Sunflower Room"}, names)
+                Assert.Equal({"Bluebirds", "Red Robins", "Sunflower Room (Pre-K) Afternoon"}, names)
                 f.btnAll.PerformClick()
                 AnswerMessageBox("Exit", "Yes")
                 f.Close()

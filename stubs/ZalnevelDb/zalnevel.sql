@@ -102,7 +102,7 @@ INSERT INTO G_ZalneVelUser (ZalneVelUserID, PersonID, Title, Identifier, UserNam
 (1, 1, 'Director', 'ALEE', 'alee', 1, 1);
 
 INSERT INTO G_WorkArea (WorkAreaID, SchoolID, WorkAreaName, IsActive) VALUES
-(101, 1, 'Bluebirds', 1), (102, 1, 'Red Robins', 1), (103, 1, 'Sunflower Room', 1),
+(101, 1, 'Bluebirds', 1), (102, 1, 'Red Robins', 1), (103, 1, 'Sunflower Room (Pre-K) Afternoon', 1),
 (104, 1, 'Old Annex', 0), (105, 1, 'Kitchen', 1), (201, 2, 'Acorns', 1);
 INSERT INTO AR_Classroom (ClassroomID, WorkAreaID) VALUES (1, 101), (2, 102), (3, 103), (4, 104), (5, 201);
 

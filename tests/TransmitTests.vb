@@ -1,0 +1,102 @@
+Imports System.Collections.Specialized
+Imports System.IO
+Imports System.Net
+Imports System.Text
+Imports System.Threading.Tasks
+
+''' <summary>
+''' The Transmit job: the tab-separated data from the sample data, uploaded to the import server
+''' stand-in.
+''' </summary>
+Public Class TransmitTests
+
+    <Fact>
+    Public Sub TransmitUploadsTheSelectedClassroomsAndReportsTheImport()
+        Using db As New HostDatabase(), importer As New ImportServer()
+            AbcShared.AbcKotChildTrackingID = StoredProcedures.GetAbcMouseChildTrackingItemId(1)
+            Dim school = StoredProcedures.GetSchoolInfo(1)
+            Dim data As New AbcTransmissionData(school.SchoolId, school.BamID)
+            Dim payload = data.CreateAbcData("101,102,103")
+            Assert.Equal(5, data.EnrolledChildCount)
+
+            Dim wc As New WebCalls()
+            wc.LogInAndTransmitData(ImportServer.Email, ImportServer.Password, payload)
+            Assert.Equal("Message from ABC Mouse:" & vbNewLine & vbNewLine & "Imported 3 teachers, 3 classes and 5 students.", wc.TransmissionErrString)
+            Assert.True(wc.TransmissionStatus)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheFileHoldsTheFilteredClassroomsAndTheirEnrolledUntrackedChildren()
+        Using db As New HostDatabase()
+            AbcShared.AbcKotChildTrackingID = New AbcKotTrackingItemId With {.AsLoadedTrackingItemId = 1}
+            Dim data As New AbcTransmissionData(1, 31415926)
+            Assert.Equal("Version" & vbTab & "1S" & Environment.NewLine &
+                         "Teachers" & vbTab & "31415926101" & vbTab & "Bluebirds" & vbTab & "bluebirds31415926101@me.com" & vbTab & "password" & vbCrLf &
+                         "Teachers" & vbTab & "31415926103" & vbTab & "Sunflower Room (Pre-K) Afternoon" & vbTab & "sunflowerroomprekaft31415926103@me.com" & vbTab & "password" & vbCrLf &
+                         "Classes" & vbTab & "31415926101" & vbTab & "31415926101" & vbTab & "Bluebirds" & vbCrLf &
+                         "Classes" & vbTab & "31415926103" & vbTab & "31415926103" & vbTab & "Sunflower Room (Pre-K) Afternoon" & vbCrLf &
+                         "Students" & vbTab & "314159261001" & vbTab & "31415926101" & vbTab & "Mia Garcia" & vbTab & "rosa.garcia@example.com" & vbTab & vbTab & "F" & vbCrLf &
+                         "Students" & vbTab & "314159261002" & vbTab & "31415926101" & vbTab & "Noah Smith" & vbTab & "jane.smith@example.com" & vbTab & vbTab & "M" & vbCrLf &
+                         "Students" & vbTab & "314159261007" & vbTab & "31415926103" & vbTab & "Ava Wilson" & vbTab & "ivy.wilson@example.com" & vbTab & vbTab & "F" & vbCrLf,
+                         data.CreateAbcData("101,103").ToString())
+            Assert.Equal(3, data.EnrolledChildCount)
+
+            Dim onlyRedRobins = data.CreateAbcData("102").ToString()
+            Assert.EndsWith("Students" & vbTab & "314159261003" & vbTab & "31415926102" & vbTab & "Alexandria-Catherine Mont" & vbTab & vbTab & vbTab & vbCrLf, onlyRedRobins)
+            Assert.Equal(1, data.EnrolledChildCount)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NoEnrolledChildrenStopsTheBuild()
+        Using db As New HostDatabase()
+            Dim ex = Assert.Throws(Of ApplicationException)(Sub() Call New AbcTransmissionData(3, 31415926).CreateAbcData("301"))
+            Assert.Equal("There were no Enrolled children found in the current school.", ex.Message)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ARefusedLoginAndAnUnreachableServerEndInTheCodesOwnMessages()
+        Dim payload As New StringBuilder("Version" & vbTab & "1S" & vbCrLf)
+        Using importer As New ImportServer()
+            Dim refused As New WebCalls()
+            refused.LogInAndTransmitData(ImportServer.Email, "wrong", payload)
+            Assert.False(refused.TransmissionStatus)
+            Assert.StartsWith("ABC Mouse reports the following problem..." & vbNewLine & vbNewLine & "Invalid e-mail address or password.", refused.TransmissionErrString)
+            Assert.EndsWith("which will take you to the ABC Mouse website.", refused.TransmissionErrString)
+        End Using
+        Global.AbcMouse.My.MySettings.Default("AbcKotUrl") = "http://127.0.0.1:" & FreePort() & "/"
+        Dim unreachable As New WebCalls()
+        unreachable.LogInAndTransmitData(ImportServer.Email, ImportServer.Password, payload)
+        Assert.False(unreachable.TransmissionStatus)
+        Assert.StartsWith("An unexpected error occurred...", unreachable.TransmissionErrString)
+    End Sub
+
+    <Fact>
+    Public Sub TheUploadIsMultipartFormDataWithTheFieldsThenTheFile()
+        Dim url = "http://127.0.0.1:" & FreePort() & "/"
+        Using listener As New HttpListener()
+            listener.Prefixes.Add(url)
+            listener.Start()
+            Dim upload = Task.Run(Function() UploadHelper.Upload(url,
+                {New FileToUpload(New MemoryStream(Encoding.UTF8.GetBytes("a" & vbTab & "b")), "file", "file", "text/csv")},
+                New NameValueCollection From {{"email", "e@x.com"}, {"password", "pw"}}))
+            Dim context = listener.GetContext()
+            Dim body = New StreamReader(context.Request.InputStream).ReadToEnd()
+            Dim boundary = context.Request.ContentType.Substring("multipart/form-data; boundary=".Length)
+            Dim line = Environment.NewLine
+            Assert.Equal("--" & boundary & line & "Content-Disposition: form-data; name=""email""" & line & line & "e@x.com" & vbCrLf &
+                         "--" & boundary & line & "Content-Disposition: form-data; name=""password""" & line & line & "pw" & vbCrLf &
+                         "--" & boundary & line & "Content-Disposition: form-data; name=""file""; filename=""file""" & line &
+                         "Content-Type: text/csv" & line & line & "a" & vbTab & "b" & vbCrLf &
+                         "--" & boundary & "--" & vbCrLf, body)
+            Assert.Equal("POST", context.Request.HttpMethod)
+            Dim reply = Encoding.UTF8.GetBytes("done")
+            context.Response.OutputStream.Write(reply, 0, reply.Length)
+            context.Response.Close()
+            Assert.Equal("done", upload.Result)
+        End Using
+    End Sub
+
+End Class
