@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' Starts the built program as the host does and looks at the windows it shows on the X display.
@@ -23,25 +24,47 @@ Friend Module Desktop
     ''' True once a mapped window with that title is on the display, False after the timeout.
     ''' </summary>
     Friend Function WaitForWindow(title As String, seconds As Integer) As Boolean
+        Return WaitFor(Function() IsWindowShown(title), seconds)
+    End Function
+
+    Friend Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
         Dim deadline = Date.Now.AddSeconds(seconds)
         Do
-            If IsWindowShown(title) Then Return True
+            If condition() Then Return True
             Threading.Thread.Sleep(250)
         Loop While Date.Now < deadline
         Return False
     End Function
 
     Friend Function IsWindowShown(title As String) As Boolean
-        For Each line In XWinInfo("-root -tree").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
-            Dim text = line.Trim()
-            If text.Contains("""" & title & """") AndAlso
-               XWinInfo("-id " & text.Split(" "c)(0)).Contains("IsViewable") Then Return True
-        Next
-        Return False
+        Return ShownWindows(title).Count > 0
     End Function
 
-    Private Function XWinInfo(arguments As String) As String
-        Using p = Process.Start(New ProcessStartInfo("xwininfo", arguments) With {
+    ''' <summary>
+    ''' The ids of the mapped windows (forms and their controls) that carry that title.
+    ''' </summary>
+    Friend Function ShownWindows(title As String) As List(Of String)
+        Return Run("xwininfo", "-root -tree").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).
+            Select(Function(line) line.Trim()).Where(Function(line) line.Contains("""" & title & """")).
+            Select(Function(line) line.Split(" "c)(0)).Where(Function(id) Run("xwininfo", "-id " & id).Contains("IsViewable")).ToList()
+    End Function
+
+    ''' <summary>
+    ''' Clicks the middle of the shown window with that title, as the user does with the mouse.
+    ''' </summary>
+    Friend Sub ClickWindow(title As String)
+        Dim info = Run("xwininfo", "-id " & ShownWindows(title).First())
+        Dim value = Function(name As String) CInt(Regex.Match(info, name & ":\s+(-?\d+)").Groups(1).Value)
+        Run("xdotool", "mousemove " & (value("Absolute upper-left X") + value("Width") \ 2) & " " &
+                                      (value("Absolute upper-left Y") + value("Height") \ 2) & " click 1")
+    End Sub
+
+    Friend Sub PressKeys(title As String, keys As String)
+        Run("xdotool", "windowfocus " & ShownWindows(title).First() & " key " & keys)
+    End Sub
+
+    Private Function Run(program As String, arguments As String) As String
+        Using p = Process.Start(New ProcessStartInfo(program, arguments) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
             Dim output = p.StandardOutput.ReadToEnd()
             p.WaitForExit()

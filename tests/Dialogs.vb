@@ -35,10 +35,34 @@ Friend Module Dialogs
     End Function
 
     ''' <summary>
-    ''' Clicks a button of a form that is not shown, as a click on it would.
+    ''' Raises a control's event through its protected On... method, as a click or key press on it
+    ''' would, also on a form that is not shown.
     ''' </summary>
-    Friend Sub Click(button As Button)
-        GetType(Button).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(button, {EventArgs.Empty})
+    Friend Sub Raise(target As Control, onEvent As String, e As EventArgs)
+        target.GetType().GetMethod(onEvent, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
     End Sub
+
+    ''' <summary>
+    ''' Posts a window message to a window's queue, as another program sends it.
+    ''' </summary>
+    Friend Sub PostMessage(window As Control, message As Integer)
+        Dim xplatUI = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI")
+        Dim msgType = GetType(Form).Assembly.GetType("System.Windows.Forms.Msg")
+        xplatUI.GetMethod("PostMessage", BindingFlags.Static Or BindingFlags.NonPublic, Nothing, {GetType(IntPtr), msgType, GetType(IntPtr), GetType(IntPtr)}, Nothing).
+            Invoke(Nothing, {window.Handle, [Enum].ToObject(msgType, message), IntPtr.Zero, IntPtr.Zero})
+    End Sub
+
+    ''' <summary>
+    ''' Runs the test thread's message loop until the condition holds, for at most 30 seconds.
+    ''' </summary>
+    Friend Function PumpUntil(condition As Func(Of Boolean)) As Boolean
+        Dim deadline = Date.Now.AddSeconds(30)
+        While Not condition()
+            If Date.Now > deadline Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return True
+    End Function
 
 End Module

@@ -32,6 +32,18 @@ Friend NotInheritable Class HostDatabase
         End Using
     End Function
 
+    ''' <summary>
+    ''' Approves every school and selects every classroom of school 1, so the start warns of nothing.
+    ''' </summary>
+    Public Sub SelectSchoolsAndClassrooms()
+        Dim schools = StoredProcedures.GetAllSchoolsList()
+        schools.ForEach(Sub(s) s.IsSelected = True)
+        StoredProcedures.SaveSchoolRecords(New ComponentModel.BindingList(Of DataTypes.SchoolInfoShort)(schools))
+        Dim classrooms = StoredProcedures.GetAllClassroomsList(1)
+        classrooms.ForEach(Sub(c) c.IsSelected = True)
+        StoredProcedures.SaveClassroomRecords(1, New ComponentModel.BindingList(Of ClassroomInfoShort)(classrooms))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         _server.Kill()
         _server.WaitForExit()

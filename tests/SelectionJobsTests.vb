@@ -67,7 +67,7 @@ Public Class SelectionJobsTests
                     tracking.btnCancel.PerformClick()
                 End Sub)
             Using main As New frmAbcMouse()
-                Click(main.btnTracking)
+                Raise(main.btnTracking, "OnClick", EventArgs.Empty)
             End Using
             Assert.Equal({"ABC Mouse opt-out", "No internet at home"}, items)
             Assert.StartsWith("You have not chosen a Tracking Item.", asked())
