@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 
 ''' <summary>
 ''' The host database stand-in on a free port of this machine, on a fresh copy of the sample data;
@@ -42,6 +43,31 @@ Friend NotInheritable Class HostDatabase
         Dim classrooms = StoredProcedures.GetAllClassroomsList(1)
         classrooms.ForEach(Sub(c) c.IsSelected = True)
         StoredProcedures.SaveClassroomRecords(1, New ComponentModel.BindingList(Of ClassroomInfoShort)(classrooms))
+    End Sub
+
+    ''' <summary>
+    ''' The main form as its Load leaves it for the sample user 1 and school 1. (Load itself closes the
+    ''' form here: the test process's command line is not the host's.)
+    ''' </summary>
+    Public Function LoadMainForm() As frmAbcMouse
+        AbcShared.ZalnevelUser = StoredProcedures.GetUserInfo(1)
+        AbcShared.SchoolInfo = StoredProcedures.GetSchoolInfo(1)
+        AbcShared.AbcKotEmailAddress = StoredProcedures.GetAbcMouseEmailAddressForZalnevelUser(1, AbcShared.ZalnevelUser)
+        AbcShared.AbcKotChildTrackingID = StoredProcedures.GetAbcMouseChildTrackingItemId(1)
+        Dim main As New frmAbcMouse()
+        GetType(frmAbcMouse).GetField("_schoolId", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(main, 1)
+        Dim window = main.Handle ' the upload's worker reports back through the form's window
+        Return main
+    End Function
+
+    ''' <summary>
+    ''' Enters the sample account and chooses Transmit, then Yes; the upload runs on its worker.
+    ''' </summary>
+    Public Shared Sub StartTransmit(main As frmAbcMouse, password As String)
+        main.txtUserName.Text = ImportServer.Email
+        main.txtPassword.Text = password
+        AnswerMessageBox("Transmit", "Yes")
+        Raise(main.btnTransmit, "OnClick", EventArgs.Empty)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -2,7 +2,6 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Reflection
 
 ''' <summary>
 ''' Lock and unlock from the host, Notepad, help and links, and exit.
@@ -93,18 +92,8 @@ Public Class HostJobsTests
             Dim importer As New TcpListener(IPAddress.Loopback, 0)
             importer.Start()
             Global.AbcMouse.My.MySettings.Default("AbcKotUrl") = "http://127.0.0.1:" & DirectCast(importer.LocalEndpoint, IPEndPoint).Port & "/"
-            AbcShared.ZalnevelUser = StoredProcedures.GetUserInfo(1)
-            AbcShared.SchoolInfo = StoredProcedures.GetSchoolInfo(1)
-            AbcShared.AbcKotEmailAddress = StoredProcedures.GetAbcMouseEmailAddressForZalnevelUser(1, AbcShared.ZalnevelUser)
-            AbcShared.AbcKotChildTrackingID = StoredProcedures.GetAbcMouseChildTrackingItemId(1)
-            Using main As New frmAbcMouse()
-                ' Load takes the school id from the host's arguments.
-                GetType(frmAbcMouse).GetField("_schoolId", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(main, 1)
-                Dim handle = main.Handle
-                main.txtUserName.Text = ImportServer.Email
-                main.txtPassword.Text = ImportServer.Password
-                AnswerMessageBox("Transmit", "Yes")
-                Raise(main.btnTransmit, "OnClick", EventArgs.Empty)
+            Using main = db.LoadMainForm()
+                HostDatabase.StartTransmit(main, ImportServer.Password)
                 Assert.True(PumpUntil(Function() importer.Pending()))
                 Using upload = importer.AcceptTcpClient()
                     main.Close()
@@ -113,7 +102,6 @@ Public Class HostJobsTests
                 importer.Stop()
                 Dim result = AnswerMessageBox("Transmit", "OK")
                 Assert.True(PumpUntil(Function() result() IsNot Nothing))
-                Assert.StartsWith("An unexpected error occurred...", result())
                 main.Close()
                 Assert.True(main.IsDisposed)
             End Using

@@ -10,19 +10,23 @@ Imports System.Threading.Tasks
 ''' </summary>
 Public Class TransmitTests
 
+    ''' <summary>
+    ''' Through the main form's Transmit. Its tracking record is not posted: the version that Load
+    ''' sets is left empty, so the post stops at its own argument check.
+    ''' </summary>
     <Fact>
     Public Sub TransmitUploadsTheSelectedClassroomsAndReportsTheImport()
         Using db As New HostDatabase(), importer As New ImportServer()
-            AbcShared.AbcKotChildTrackingID = StoredProcedures.GetAbcMouseChildTrackingItemId(1)
-            Dim school = StoredProcedures.GetSchoolInfo(1)
-            Dim data As New AbcTransmissionData(school.SchoolId, school.BamID)
-            Dim payload = data.CreateAbcData("101,102,103")
-            Assert.Equal(5, data.EnrolledChildCount)
-
-            Dim wc As New WebCalls()
-            wc.LogInAndTransmitData(ImportServer.Email, ImportServer.Password, payload)
-            Assert.Equal("Message from ABC Mouse:" & vbNewLine & vbNewLine & "Imported 3 teachers, 3 classes and 5 students.", wc.TransmissionErrString)
-            Assert.True(wc.TransmissionStatus)
+            db.SelectSchoolsAndClassrooms()
+            Using main = db.LoadMainForm()
+                HostDatabase.StartTransmit(main, ImportServer.Password)
+                Dim result = AnswerMessageBox("Transmit", "OK")
+                Assert.True(PumpUntil(Function() result() IsNot Nothing))
+                Assert.Equal("Message from ABC Mouse:" & vbNewLine & vbNewLine & "Imported 3 teachers, 3 classes and 5 students." &
+                             vbNewLine & vbNewLine & "Total count of Child Records transmitted: 5.", result())
+            End Using
+            Assert.Equal(ImportServer.Email, StoredProcedures.GetAbcMouseEmailAddressForZalnevelUser(1, AbcShared.ZalnevelUser).AsLoadedEmailAddress)
+            Assert.Equal("ABC Mouse: Successfully uploaded data file", db.Run("SELECT EventMessage FROM G_EventLog").Rows(0)("EventMessage"))
         End Using
     End Sub
 
