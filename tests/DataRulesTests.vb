@@ -19,6 +19,9 @@ Public Class DataRulesTests
 
             address.CurrentEmailAddress = "ann@example.com"
             StoredProcedures.SaveAbcMouseEmailAddressForZalnevelUser(1, address, user)
+            ' A retried Transmit saves the same object again, still with PK -1: the database refuses it.
+            Assert.Throws(Of DataAccessLayerUniqueConstraintException)(
+                Sub() StoredProcedures.SaveAbcMouseEmailAddressForZalnevelUser(1, address, user))
             Dim saved = StoredProcedures.GetAbcMouseEmailAddressForZalnevelUser(1, user)
             Assert.NotEqual(-1, saved.PK)
             Assert.Equal("ann@example.com", saved.AsLoadedEmailAddress)

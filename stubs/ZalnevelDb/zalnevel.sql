@@ -26,7 +26,7 @@ CREATE TABLE G_TrackingItems (TrackingItemID INTEGER PRIMARY KEY, SchoolID INT R
 CREATE TABLE G_TrackingData (TrackingDataID INTEGER PRIMARY KEY, TrackingItemID INT REFERENCES G_TrackingItems,
   TrackingExTID INT, TargetID INT);
 CREATE TABLE G_ExtrasData (ExtraDataID INTEGER PRIMARY KEY, ExtraID INT, RecordType INT, SchoolID INT,
-  KeyValue NVARCHAR, Data1 NVARCHAR, Data2 NVARCHAR);
+  KeyValue NVARCHAR, Data1 NVARCHAR, Data2 NVARCHAR, UNIQUE (ExtraID, RecordType, SchoolID, KeyValue));
 CREATE TABLE G_EventLog (EventLogID INTEGER PRIMARY KEY, Severity INT, EventType INT, Component INT,
   EventDate DATETIME, ZalnevelUserID INT, Computer NVARCHAR, EventMessage NVARCHAR, SchoolID INT);
 
