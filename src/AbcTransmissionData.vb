@@ -55,7 +55,8 @@ Friend NotInheritable Class AbcTransmissionData
 
     Friend Function CreateAbcData(classroomIdsFilter As String) As StringBuilder
         ' A Nothing or empty filter matches no classroom, so only the version line is written.
-        _classroomIdsFilter = If(classroomIdsFilter, "")
+        ' Commas around the list let each ID be matched whole.
+        _classroomIdsFilter = "," & If(classroomIdsFilter, "") & ","
         _sb = New StringBuilder(3000)
 
         ' Reset so a second call on the same instance counts only its own students.
@@ -97,9 +98,8 @@ Friend NotInheritable Class AbcTransmissionData
             ' DirectCast needs WorkAreaID to come back as an Integer. Any other type throws
             ' InvalidCastException.
             If _uniquePrimaryClassroomIDs.Contains(DirectCast(dtClassrooms.Rows(i)("WorkAreaID"), Integer)) Then
-                ' The ID's text is searched for anywhere in the filter string, so the filter is
-                ' matched as text, not parsed as a list.
-                If _classroomIdsFilter.IndexOf(dtClassrooms.Rows(i)("WorkAreaID").ToString(), StringComparison.Ordinal) > -1 Then
+                ' The ID's text, between commas, is searched for in the filter string.
+                If _classroomIdsFilter.IndexOf("," & dtClassrooms.Rows(i)("WorkAreaID").ToString() & ",", StringComparison.Ordinal) > -1 Then
                     _sb.AppendFormat(
                         ROW_TEMPLATE,
                         _delimiter,
@@ -108,7 +108,7 @@ Friend NotInheritable Class AbcTransmissionData
                         dtClassrooms.Rows(i)("WorkAreaName").ToString(),                              'FirstName
                         MakeTeacherUserName(dtClassrooms.Rows(i)("WorkAreaName").ToString(),           'Username
                                             dtClassrooms.Rows(i)("WorkAreaID").ToString()),
-                        "password"                                                                    'Password
+                        My.Settings.TeacherPassword                                                   'Password
                     )
                 End If
             End If
@@ -123,7 +123,7 @@ Friend NotInheritable Class AbcTransmissionData
 
         For i = 0 To dtClassrooms.Rows.Count - 1
             If _uniquePrimaryClassroomIDs.Contains(DirectCast(dtClassrooms.Rows(i)("WorkAreaID"), Integer)) Then
-                If _classroomIdsFilter.IndexOf(dtClassrooms.Rows(i)("WorkAreaID").ToString(), StringComparison.Ordinal) > -1 Then
+                If _classroomIdsFilter.IndexOf("," & dtClassrooms.Rows(i)("WorkAreaID").ToString() & ",", StringComparison.Ordinal) > -1 Then
                     _sb.AppendFormat(
                         ROW_TEMPLATE,
                         _delimiter,
@@ -147,7 +147,7 @@ Friend NotInheritable Class AbcTransmissionData
         For Each childId In dictStudents.Keys
             ' Children with no primary classroom (zero or less) are left out.
             If dictStudents(childId).PrimaryClassroomID > 0 Then
-                If _classroomIdsFilter.IndexOf(dictStudents(childId).PrimaryClassroomID.ToString(), StringComparison.Ordinal) > -1 Then
+                If _classroomIdsFilter.IndexOf("," & dictStudents(childId).PrimaryClassroomID.ToString() & ",", StringComparison.Ordinal) > -1 Then
                     _sb.AppendFormat(
                         ROW_TEMPLATE,
                         _delimiter,

@@ -63,7 +63,7 @@ Friend NotInheritable Class StoredProcedures
           'is allowed to be installed multiple times then this line would need to change
           'with maybe a select script.  The main idea is that we need to identify the school
           'from bam's perspective and then impersonate a generic user for ZalneVel within bam.
-          sci.BamID = CType(Replace(DirectCast(dt.Rows(0)("value"), String), "-", "").Substring(0, 8), Integer)
+          sci.BamID = Convert.ToInt32(Replace(DirectCast(dt.Rows(0)("value"), String), "-", "").Substring(0, 8), 16)
         End If
       End Using
     End Using
@@ -289,6 +289,8 @@ Friend NotInheritable Class StoredProcedures
         ' dictionary.
         Throw New ApplicationException("There were no Enrolled children found in the current school.")
       End If
+      ' Every enrolled child is excluded by tracking: there is no one to look up.
+      If childDic.Count = 0 Then Return childDic
 
       datalayer.Query = GetChildInfoSQL(sb.ToString().TrimEnd(","))
       dt = datalayer.ExecuteDataTable()

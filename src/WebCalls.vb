@@ -127,8 +127,8 @@ Friend NotInheritable Class WebCalls
                err = ""
                suc = ""
 
-               errStr = errStr.Replace("\/", " ")
-               sucString = sucString.Replace("\/", " ")
+               errStr = errStr.Replace("\/", "/")
+               sucString = sucString.Replace("\/", "/")
 
                Me.err = errStr
                Me.suc = sucString

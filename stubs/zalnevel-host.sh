@@ -17,7 +17,7 @@ program="$here/../src/bin/Debug/net48/AbcMouse.exe"
 dotnet build -nologo -v q "$here/../src/AbcMouse.vbproj" >/dev/null
 dotnet build -nologo -v q "$here/ZalnevelDb/ZalnevelDb.vbproj" >/dev/null
 dotnet build -nologo -v q "$here/AbcMouseImporter/AbcMouseImporter.vbproj" >/dev/null
-sed -i "s#<value>[^<]*</value>#<value>http://127.0.0.1:$importer_port/</value>#" "$program.config"
+sed -i "/\"AbcKotUrl\"/,/<\/setting>/s#<value>[^<]*</value>#<value>http://127.0.0.1:$importer_port/</value>#" "$program.config"
 
 dotnet "$here/ZalnevelDb/bin/Debug/net10.0/ZalnevelDb.dll" "$db_port" "$here/ZalnevelDb/zalnevel.db" &
 db=$!

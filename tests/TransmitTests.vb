@@ -18,7 +18,10 @@ Public Class TransmitTests
     Public Sub TransmitUploadsTheSelectedClassroomsAndReportsTheImport()
         Using db As New HostDatabase(), importer As New ImportServer()
             db.SelectSchoolsAndClassrooms()
+            ' The install id's first part is hexadecimal, as in the code's own example.
+            db.Run("UPDATE ExtendedProperties SET value = @value WHERE name = @name", "@value", "00bb74ac-0000-0000-0000-000000000000", "@name", "TNGInstallmentID")
             Using main = db.LoadMainForm()
+                Assert.Equal(&HBB74AC, AbcShared.SchoolInfo.BamID)
                 HostDatabase.StartTransmit(main, ImportServer.Password)
                 Dim result = AnswerMessageBox("Transmit", "OK")
                 Assert.True(PumpUntil(Function() result() IsNot Nothing))
@@ -30,14 +33,24 @@ Public Class TransmitTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Red Robins becomes classroom 10, whose id is part of 101 and 103; the teachers' password is
+    ''' the TeacherPassword setting.
+    ''' </summary>
     <Fact>
     Public Sub TheFileHoldsTheFilteredClassroomsAndTheirEnrolledUntrackedChildren()
         Using db As New HostDatabase()
+            For Each renumber In {"INSERT INTO G_WorkArea SELECT 10, SchoolID, WorkAreaName, IsActive FROM G_WorkArea WHERE WorkAreaID = 102",
+                                  "UPDATE AR_Classroom SET WorkAreaID = 10 WHERE WorkAreaID = 102",
+                                  "UPDATE AR_ChildSchool SET PrimaryWorkAreaID = 10 WHERE PrimaryWorkAreaID = 102"}
+                db.Run(renumber)
+            Next
+            Global.AbcMouse.My.MySettings.Default("TeacherPassword") = "Elm-Teachers-1"
             AbcShared.AbcKotChildTrackingID = New AbcKotTrackingItemId With {.AsLoadedTrackingItemId = 1}
             Dim data As New AbcTransmissionData(1, 31415926)
             Assert.Equal("Version" & vbTab & "1S" & Environment.NewLine &
-                         "Teachers" & vbTab & "31415926101" & vbTab & "Bluebirds" & vbTab & "bluebirds31415926101@me.com" & vbTab & "password" & vbCrLf &
-                         "Teachers" & vbTab & "31415926103" & vbTab & "Sunflower Room (Pre-K) Afternoon" & vbTab & "sunflowerroomprekaft31415926103@me.com" & vbTab & "password" & vbCrLf &
+                         "Teachers" & vbTab & "31415926101" & vbTab & "Bluebirds" & vbTab & "bluebirds31415926101@me.com" & vbTab & "Elm-Teachers-1" & vbCrLf &
+                         "Teachers" & vbTab & "31415926103" & vbTab & "Sunflower Room (Pre-K) Afternoon" & vbTab & "sunflowerroomprekaft31415926103@me.com" & vbTab & "Elm-Teachers-1" & vbCrLf &
                          "Classes" & vbTab & "31415926101" & vbTab & "31415926101" & vbTab & "Bluebirds" & vbCrLf &
                          "Classes" & vbTab & "31415926103" & vbTab & "31415926103" & vbTab & "Sunflower Room (Pre-K) Afternoon" & vbCrLf &
                          "Students" & vbTab & "314159261001" & vbTab & "31415926101" & vbTab & "Mia Garcia" & vbTab & "rosa.garcia@example.com" & vbTab & vbTab & "F" & vbCrLf &
@@ -46,8 +59,8 @@ Public Class TransmitTests
                          data.CreateAbcData("101,103").ToString())
             Assert.Equal(3, data.EnrolledChildCount)
 
-            Dim onlyRedRobins = data.CreateAbcData("102").ToString()
-            Assert.EndsWith("Students" & vbTab & "314159261003" & vbTab & "31415926102" & vbTab & "Alexandria-Catherine Mont" & vbTab & vbTab & vbTab & vbCrLf, onlyRedRobins)
+            Dim onlyRedRobins = data.CreateAbcData("10").ToString()
+            Assert.EndsWith("Students" & vbTab & "314159261003" & vbTab & "3141592610" & vbTab & "Alexandria-Catherine Mont" & vbTab & vbTab & vbTab & vbCrLf, onlyRedRobins)
             Assert.Equal(1, data.EnrolledChildCount)
         End Using
     End Sub

@@ -47,6 +47,15 @@ Namespace My
                 Return CType(Me("AbcKotUrl"),String)
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("password")>  _
+        Public ReadOnly Property TeacherPassword() As String
+            Get
+                Return CType(Me("TeacherPassword"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
