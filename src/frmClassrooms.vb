@@ -10,7 +10,7 @@ Public Class frmClassrooms
   Public Sub New(ByVal schoolId As Integer, ByVal schoolName As String)
     ' Zero is accepted; only negative ids are rejected.
     If schoolId < 0 Then
-      Throw New ArgumentNullException("schoolId")
+      Throw New ArgumentOutOfRangeException("schoolId")
     End If
     If String.IsNullOrEmpty(schoolName) Then
       Throw New ArgumentNullException("schoolName")
@@ -46,7 +46,8 @@ Public Class frmClassrooms
                                                        MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
       If userChoice = Windows.Forms.DialogResult.Yes Then
         SaveAll()
-        e.Cancel = False
+        ' A save that failed leaves the edits dirty, and the form stays open with them.
+        e.Cancel = CheckIsDirty()
       ElseIf userChoice = Windows.Forms.DialogResult.No Then
         e.Cancel = False
       Else

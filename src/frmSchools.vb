@@ -26,7 +26,8 @@ Public Class frmSchools
             Dim result = MessageBox.Show(Me, msg, "Exit", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
             If result = DialogResult.Yes Then
                 SaveAll()
-                e.Cancel = False
+                ' A save that failed leaves the edits dirty, and the form stays open with them.
+                e.Cancel = CheckIsDirty()
             ElseIf result = DialogResult.No Then
                 e.Cancel = False
             Else

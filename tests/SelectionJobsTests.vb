@@ -23,6 +23,7 @@ Public Class SelectionJobsTests
                 f.Close()
                 Assert.StartsWith("There are unsaved Changes.", asked())
                 Assert.False(f.IsDisposed)
+                YesWithAFailingSaveKeepsTheFormOpen(db, f)
                 AnswerMessageBox("Exit", "No")
                 f.Close()
                 Assert.True(f.IsDisposed)
@@ -40,12 +41,27 @@ Public Class SelectionJobsTests
                 Dim names = DirectCast(f.DataGridClassrooms.DataSource, BindingList(Of ClassroomInfoShort)).Select(Function(c) c.ClassroomName)
                 Assert.Equal({"Bluebirds", "Red Robins", "Sunflower Room (Pre-K) Afternoon"}, names)
                 f.btnAll.PerformClick()
+                YesWithAFailingSaveKeepsTheFormOpen(db, f)
                 AnswerMessageBox("Exit", "Yes")
                 f.Close()
                 Assert.True(f.IsDisposed)
             End Using
             Assert.Equal({101, 102, 103}, StoredProcedures.GetAllClassroomsList(1).Where(Function(c) c.IsSelected).Select(Function(c) c.WorkAreaId))
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Yes to the unsaved changes while the save fails shows the save's error and keeps the form
+    ''' open with the edits.
+    ''' </summary>
+    Private Shared Sub YesWithAFailingSaveKeepsTheFormOpen(db As HostDatabase, f As Form)
+        db.Run("ALTER TABLE G_ExtrasData RENAME TO G_ExtrasDataAway")
+        AnswerMessageBox("Exit", "Yes")
+        Dim failed = AnswerMessageBox("Save", "OK")
+        f.Close()
+        Assert.StartsWith("Unexpected Error:", failed())
+        Assert.False(f.IsDisposed)
+        db.Run("ALTER TABLE G_ExtrasDataAway RENAME TO G_ExtrasData")
     End Sub
 
     <Fact>
