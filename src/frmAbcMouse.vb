@@ -736,7 +736,7 @@ Public Class frmAbcMouse
             Me.Invoke(New MethodInvoker(AddressOf LockExtra))
         ElseIf (m.Msg = WM_UNLOCK_EXTRA) Then
             ' The splash exists only after a lock, so an unlock with no lock active skips straight
-            ' to restoring positions.
+            ' to restoring positions, and there are none to restore before the first lock.
             If lockScreen IsNot Nothing Then
                 DirectCast(lockScreen, Form).Close()
                 lockScreen.Dispose()
@@ -746,7 +746,7 @@ Public Class frmAbcMouse
             End If
 
             ' Iterate through all the open forms and restore their position.
-            _formLoop.RestoreOpenFormPositions()
+            If _formLoop IsNot Nothing Then _formLoop.RestoreOpenFormPositions()
 
         Else
             MyBase.WndProc(m)

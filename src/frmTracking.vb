@@ -13,8 +13,8 @@ Public Class frmTracking
     End Sub
 
     ''' <summary>
-    ''' Every way out of the dialog passes through here, so this is the only place DialogResult is
-    ''' set.
+    ''' Every way out of the dialog but a failed load passes through here, so this is the only place
+    ''' DialogResult is set.
     ''' </summary>
     Private Sub frmTracking_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         If cmbTracking.SelectedItem Is Nothing OrElse cmbTracking.SelectedIndex = -1 Then
@@ -72,6 +72,8 @@ Public Class frmTracking
             End If
         Catch ex As Exception
             MessageBox.Show(Me, "Error retrieving Child Tracking Items. Unable to use Tracking to filter children from the transmission file!", "Tracking", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            ' There is nothing to choose, so the close skips the closing check and ends with Cancel.
+            RemoveHandler Me.Closing, AddressOf frmTracking_Closing
             Me.Close()
         Finally
             Me.Cursor = Cursors.Default

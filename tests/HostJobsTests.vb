@@ -24,6 +24,7 @@ Public Class HostJobsTests
                     covered = f.Size
                     PostMessage(main, &H8750)
                 End Sub)
+            PostMessage(main, &H8750) ' an unlock before any lock has nothing to restore
             PostMessage(main, &H8250)
             Assert.True(PumpUntil(Function() splash IsNot Nothing AndAlso splash.IsDisposed))
             Assert.Equal(Point.Empty, locked)
