@@ -78,7 +78,7 @@ Friend NotInheritable Class StoredProcedures
     'StaffEmail20171026- This is what i expect to find
     DeleteBadAddressRecords()
     Dim retObj As AbcKotEmailAddress
-    Dim dic As Dictionary(Of String, ExtrasDataRedord) = GetExtrasDataRecords(schoolId, 1)
+    Dim dic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(schoolId, 1)
     If dic.ContainsKey(user.UserId.ToString()) Then
       retObj = New AbcKotEmailAddress With {.PK = dic.Item(user.UserId.ToString()).ExtrasDataId_Pk, .AsLoadedEmailAddress = dic.Item(user.UserId.ToString()).Data1}
     Else
@@ -166,7 +166,7 @@ Friend NotInheritable Class StoredProcedures
   ''' </summary>
   Friend Shared Function GetAbcMouseChildTrackingItemId(ByVal schoolId As Integer) As AbcKotTrackingItemId
     Dim retObj As New AbcKotTrackingItemId
-    Dim dic As Dictionary(Of String, ExtrasDataRedord) = GetExtrasDataRecords(schoolId, 2)
+    Dim dic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(schoolId, 2)
     If (dic IsNot Nothing AndAlso dic.Count > 0 AndAlso dic.Item("-1").SchoolId = schoolId) Then
       retObj.PK = dic.Item("-1").ExtrasDataId_Pk
       ' Data1 is stored as text, so it must hold a whole number.
@@ -198,8 +198,8 @@ Friend NotInheritable Class StoredProcedures
   ''' Returns every ExtrasData row for ExtraID 10, the school and the record type, keyed by
   ''' KeyValue. An empty result gives an empty dictionary, never Nothing.
   ''' </summary>
-  Friend Shared Function GetExtrasDataRecords(ByVal schoolId As Integer, ByVal recordType As Integer) As Dictionary(Of String, ExtrasDataRedord)
-    Dim dic As New Dictionary(Of String, ExtrasDataRedord)
+  Friend Shared Function GetExtrasDataRecords(ByVal schoolId As Integer, ByVal recordType As Integer) As Dictionary(Of String, ExtrasDataRecord)
+    Dim dic As New Dictionary(Of String, ExtrasDataRecord)
     Using datalayer As New SqlDataAccessLayer
       datalayer.CreateConnection(DatabaseHelper.GetConnectionString)
       datalayer.Query = "G_ExtrasData_GetInfoByExtraIdSchoolIdTypeId"
@@ -209,7 +209,7 @@ Friend NotInheritable Class StoredProcedures
       Using dt As DataTable = datalayer.ExecuteDataTable()
         If (dt IsNot Nothing) Then
           For i As Integer = 0 To dt.Rows.Count - 1
-            Dim rec As New ExtrasDataRedord
+            Dim rec As New ExtrasDataRecord
             With rec
               .ExtrasDataId_Pk = CInt(dt.Rows(i)("ExtraDataID").ToString)
               ' ExtraID and RecordType must fit a Byte (0 to 255), or the conversion throws.
@@ -561,7 +561,7 @@ Friend NotInheritable Class StoredProcedures
       Next
     End Using
 
-    Dim evdrDic As Dictionary(Of String, ExtrasDataRedord) = GetExtrasDataRecords(-1, 3)
+    Dim evdrDic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(-1, 3)
     ' Selections apply only when exactly one global row exists and it has a non-empty Data2.
     If (evdrDic IsNot Nothing AndAlso evdrDic.Count = 1 AndAlso (Not String.IsNullOrEmpty(evdrDic.Item("-1").Data2))) Then
       Dim arr() As String = evdrDic.Item("-1").Data2.Split(CChar(","))
@@ -604,7 +604,7 @@ Friend NotInheritable Class StoredProcedures
     End Using
 
     Dim schoolIdStr As String = schoolId.ToString
-    Dim evdrDic As Dictionary(Of String, ExtrasDataRedord) = GetExtrasDataRecords(schoolId, 4)
+    Dim evdrDic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(schoolId, 4)
     ' The row is looked up by the school id as text, matching the KeyValue written by the
     ' classroom save.
     If (evdrDic IsNot Nothing AndAlso evdrDic.ContainsKey(schoolIdStr) AndAlso (Not String.IsNullOrEmpty(evdrDic.Item(schoolIdStr).Data2))) Then

@@ -1,4 +1,4 @@
-Friend NotInheritable Class ExtrasDataRedord
+Friend NotInheritable Class ExtrasDataRecord
 	Public ExtrasDataId_Pk As Integer
 	Public ExtraID As Integer
 	Public RecordType As Byte
