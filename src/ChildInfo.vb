@@ -37,13 +37,13 @@ Friend NotInheritable Class ChildInfo
 			Me._FirstName = value
 		End Set
 	End Property
-	Private _MiddleIniitial As String
-	Public Property MiddleIniitial() As String
+	Private _MiddleInitial As String
+	Public Property MiddleInitial() As String
 		Get
-			Return Me._MiddleIniitial
+			Return Me._MiddleInitial
 		End Get
 		Set
-			Me._MiddleIniitial = value
+			Me._MiddleInitial = value
 		End Set
 	End Property
 	Private _DOB As Date

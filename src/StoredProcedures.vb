@@ -301,7 +301,7 @@ Friend NotInheritable Class StoredProcedures
           childDic.Item(cid).PrimaryClassroomID = DirectCast(dt.Rows(i)("PrimaryWorkAreaID"), Integer)
           childDic.Item(cid).LastName = dt.Rows(i)("LastName").ToString.Trim()
           childDic.Item(cid).FirstName = dt.Rows(i)("FirstName").ToString.Trim()
-          childDic.Item(cid).MiddleIniitial = dt.Rows(i)("MiddleInit").ToString.Trim()
+          childDic.Item(cid).MiddleInitial = dt.Rows(i)("MiddleInit").ToString.Trim()
           childDic.Item(cid).DOB = DirectCast(dt.Rows(i)("DOB"), Date)
           childDic.Item(cid).Gender = dt.Rows(i)("Gender").ToString.Trim
           ' Starts empty so children with no lives-with contact still have a non-null email.
