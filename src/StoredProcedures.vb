@@ -78,7 +78,7 @@ Friend NotInheritable Class StoredProcedures
     'StaffEmail20171026- This is what i expect to find
     DeleteBadAddressRecords()
     Dim retObj As AbcKotEmailAddress
-    Dim dic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(schoolId, 1)
+    Dim dic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(schoolId, AbcShared.EXTRA_RECORD_EMAIL_ADDRESS)
     If dic.ContainsKey(user.UserId.ToString()) Then
       retObj = New AbcKotEmailAddress With {.PK = dic.Item(user.UserId.ToString()).ExtrasDataId_Pk, .AsLoadedEmailAddress = dic.Item(user.UserId.ToString()).Data1}
     Else
@@ -97,8 +97,8 @@ Friend NotInheritable Class StoredProcedures
       dl.CreateConnection(DatabaseHelper.GetConnectionString)
       If (address.PK = -1 AndAlso address.CurrentEmailAddress <> String.Empty) Then
         dl.Query = "G_ExtrasData_InsertRecord"
-        dl.AddParameter("@ExtraID", 10)
-        dl.AddParameter("@RecordType", 1)
+        dl.AddParameter("@ExtraID", AbcShared.EXTRA_ID)
+        dl.AddParameter("@RecordType", AbcShared.EXTRA_RECORD_EMAIL_ADDRESS)
         dl.AddParameter("@SchoolID", schoolId)
         dl.AddParameter("@KeyValue", user.UserId.ToString())
         dl.AddParameter("@Data1", CType(address.CurrentEmailAddress, String))
@@ -107,8 +107,8 @@ Friend NotInheritable Class StoredProcedures
       ElseIf (address.PK <> -1 AndAlso (address.AsLoadedEmailAddress <> address.CurrentEmailAddress)) Then
         dl.Query = "G_ExtrasData_UpdateRecord"
         dl.AddParameter("@ExtraDataID", address.PK)
-        dl.AddParameter("@ExtraID", 10)
-        dl.AddParameter("@RecordType", 1)
+        dl.AddParameter("@ExtraID", AbcShared.EXTRA_ID)
+        dl.AddParameter("@RecordType", AbcShared.EXTRA_RECORD_EMAIL_ADDRESS)
         dl.AddParameter("@SchoolID", schoolId)
         dl.AddParameter("@KeyValue", user.UserId.ToString())
         dl.AddParameter("@Data1", CType(address.CurrentEmailAddress, String))
@@ -139,8 +139,8 @@ Friend NotInheritable Class StoredProcedures
       dl.CreateConnection(DatabaseHelper.GetConnectionString)
       If (trackingId.PK = -1 AndAlso trackingId.CurrentTrackingItemId <> -1) Then
         dl.Query = "G_ExtrasData_InsertRecord"
-        dl.AddParameter("@ExtraID", 10)
-        dl.AddParameter("@RecordType", 2)
+        dl.AddParameter("@ExtraID", AbcShared.EXTRA_ID)
+        dl.AddParameter("@RecordType", AbcShared.EXTRA_RECORD_TRACKING_ID)
         dl.AddParameter("@SchoolID", schoolId)
         dl.AddParameter("@KeyValue", "-1")
         dl.AddParameter("@Data1", trackingId.CurrentTrackingItemId)
@@ -149,8 +149,8 @@ Friend NotInheritable Class StoredProcedures
       ElseIf (trackingId.PK <> -1 AndAlso (trackingId.AsLoadedTrackingItemId <> trackingId.CurrentTrackingItemId)) Then
         dl.Query = "G_ExtrasData_UpdateRecord"
         dl.AddParameter("@ExtraDataID", trackingId.PK)
-        dl.AddParameter("@ExtraID", 10)
-        dl.AddParameter("@RecordType", 2)
+        dl.AddParameter("@ExtraID", AbcShared.EXTRA_ID)
+        dl.AddParameter("@RecordType", AbcShared.EXTRA_RECORD_TRACKING_ID)
         dl.AddParameter("@SchoolID", schoolId)
         dl.AddParameter("@KeyValue", -1)
         dl.AddParameter("@Data1", trackingId.CurrentTrackingItemId)
@@ -166,7 +166,7 @@ Friend NotInheritable Class StoredProcedures
   ''' </summary>
   Friend Shared Function GetAbcMouseChildTrackingItemId(ByVal schoolId As Integer) As AbcKotTrackingItemId
     Dim retObj As New AbcKotTrackingItemId
-    Dim dic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(schoolId, 2)
+    Dim dic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(schoolId, AbcShared.EXTRA_RECORD_TRACKING_ID)
     If (dic IsNot Nothing AndAlso dic.Count > 0 AndAlso dic.Item("-1").SchoolId = schoolId) Then
       retObj.PK = dic.Item("-1").ExtrasDataId_Pk
       ' Data1 is stored as text, so it must hold a whole number.
@@ -203,7 +203,7 @@ Friend NotInheritable Class StoredProcedures
     Using datalayer As New SqlDataAccessLayer
       datalayer.CreateConnection(DatabaseHelper.GetConnectionString)
       datalayer.Query = "G_ExtrasData_GetInfoByExtraIdSchoolIdTypeId"
-      datalayer.AddParameter("@ExtraID", 10)
+      datalayer.AddParameter("@ExtraID", AbcShared.EXTRA_ID)
       datalayer.AddParameter("@SchoolID", schoolId)
       datalayer.AddParameter("@RecordType", recordType)
       Using dt As DataTable = datalayer.ExecuteDataTable()
@@ -364,8 +364,8 @@ Friend NotInheritable Class StoredProcedures
   ''' </summary>
   Private Shared Sub DeleteBadAddressRecords()
     Try
-      Dim query As String = "DELETE FROM G_ExtrasData WHERE ExtraID = " & 10 &
-                            " AND RecordType = " & 1 & " AND SchoolID = -1"
+      Dim query As String = "DELETE FROM G_ExtrasData WHERE ExtraID = " & AbcShared.EXTRA_ID &
+                            " AND RecordType = " & AbcShared.EXTRA_RECORD_EMAIL_ADDRESS & " AND SchoolID = -1"
       Using datalayer As New SqlDataAccessLayer
         datalayer.CreateConnection(DatabaseHelper.GetConnectionString)
         datalayer.Query = query
@@ -479,7 +479,7 @@ Friend NotInheritable Class StoredProcedures
   Private Shared Function GetSaveSelectedSchoolsSQL(ByVal selectedSchoolIds As String) As String
     Dim val As String = String.Format("DELETE FROM G_ExtrasData where ExtraID = {0} and RecordType = {1};" &
                                      "INSERT INTO G_ExtrasData(ExtraID,RecordType,SchoolID,KeyValue,Data1,Data2)" &
-                                     "VALUES({0},{1},-1, -1, '','{2}');", 10, 3, selectedSchoolIds)
+                                     "VALUES({0},{1},-1, -1, '','{2}');", AbcShared.EXTRA_ID, AbcShared.EXTRA_RECORD_SELECTED_SCHOOLS, selectedSchoolIds)
     Return val
   End Function
 
@@ -488,7 +488,7 @@ Friend NotInheritable Class StoredProcedures
     ' holds the workarea CSV.
     Dim val As String = String.Format("DELETE FROM G_ExtrasData where ExtraID = {0} and RecordType = {1} ANd SchoolId = {3};" &
                                      "INSERT INTO G_ExtrasData(ExtraID,RecordType,SchoolID,KeyValue,Data1,Data2)" &
-                                     "VALUES({0},{1},{3},{3},'','{2}');", 10, 4, selectedWorkAreaIds, schoolId)
+                                     "VALUES({0},{1},{3},{3},'','{2}');", AbcShared.EXTRA_ID, AbcShared.EXTRA_RECORD_SELECTED_CLASSROOMS, selectedWorkAreaIds, schoolId)
     Return val
   End Function
 
@@ -561,7 +561,7 @@ Friend NotInheritable Class StoredProcedures
       Next
     End Using
 
-    Dim evdrDic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(-1, 3)
+    Dim evdrDic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(-1, AbcShared.EXTRA_RECORD_SELECTED_SCHOOLS)
     ' Selections apply only when exactly one global row exists and it has a non-empty Data2.
     If (evdrDic IsNot Nothing AndAlso evdrDic.Count = 1 AndAlso (Not String.IsNullOrEmpty(evdrDic.Item("-1").Data2))) Then
       Dim arr() As String = evdrDic.Item("-1").Data2.Split(CChar(","))
@@ -604,7 +604,7 @@ Friend NotInheritable Class StoredProcedures
     End Using
 
     Dim schoolIdStr As String = schoolId.ToString
-    Dim evdrDic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(schoolId, 4)
+    Dim evdrDic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(schoolId, AbcShared.EXTRA_RECORD_SELECTED_CLASSROOMS)
     ' The row is looked up by the school id as text, matching the KeyValue written by the
     ' classroom save.
     If (evdrDic IsNot Nothing AndAlso evdrDic.ContainsKey(schoolIdStr) AndAlso (Not String.IsNullOrEmpty(evdrDic.Item(schoolIdStr).Data2))) Then

@@ -374,7 +374,7 @@ Public Class frmAbcMouse
         Try
             ' A False result locks the form and stops the upload. An exception here is ignored and
             ' the upload continues.
-            If ExtraTracking.PostExtraTrackingRecord(AbcShared.SchoolInfo.BamID, 10, AbcShared.SchoolInfo.SchoolId, AbcShared.ZalnevelUser.DisplayName, "", "", _extraVersion) = False Then
+            If ExtraTracking.PostExtraTrackingRecord(AbcShared.SchoolInfo.BamID, AbcShared.EXTRA_ID, AbcShared.SchoolInfo.SchoolId, AbcShared.ZalnevelUser.DisplayName, "", "", _extraVersion) = False Then
                 ' Lock down the form
                 LockDownForm()
                 theStatus(0) = ExtraTracking.AccessDeniedMessage
