@@ -101,7 +101,7 @@ Friend NotInheritable Class StoredProcedures
         dl.AddParameter("@RecordType", AbcShared.EXTRA_RECORD_EMAIL_ADDRESS)
         dl.AddParameter("@SchoolID", schoolId)
         dl.AddParameter("@KeyValue", user.UserId.ToString())
-        dl.AddParameter("@Data1", CType(address.CurrentEmailAddress, String))
+        dl.AddParameter("@Data1", address.CurrentEmailAddress)
         dl.AddParameter("@Data2", "")
         dl.ExecuteNonQuery()
       ElseIf (address.PK <> -1 AndAlso (address.AsLoadedEmailAddress <> address.CurrentEmailAddress)) Then
@@ -111,7 +111,7 @@ Friend NotInheritable Class StoredProcedures
         dl.AddParameter("@RecordType", AbcShared.EXTRA_RECORD_EMAIL_ADDRESS)
         dl.AddParameter("@SchoolID", schoolId)
         dl.AddParameter("@KeyValue", user.UserId.ToString())
-        dl.AddParameter("@Data1", CType(address.CurrentEmailAddress, String))
+        dl.AddParameter("@Data1", address.CurrentEmailAddress)
         dl.AddParameter("@Data2", "")
         dl.ExecuteNonQuery()
       End If
@@ -318,7 +318,7 @@ Friend NotInheritable Class StoredProcedures
       For i As Integer = 0 To dt.Rows.Count - 1
         cid = DirectCast(dt.Rows(i)("ChildSchoolID"), Integer)
         If (childDic.ContainsKey(cid)) Then
-          tempParentEmail = CType(dt.Rows(i)("Email").ToString.Trim.ToLower & "", String)
+          tempParentEmail = dt.Rows(i)("Email").ToString.Trim.ToLower
           If (IsEmailValid(tempParentEmail)) Then
             childDic.Item(cid).ParentEmail = tempParentEmail
           Else
@@ -564,7 +564,7 @@ Friend NotInheritable Class StoredProcedures
     Dim evdrDic As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(-1, AbcShared.EXTRA_RECORD_SELECTED_SCHOOLS)
     ' Selections apply only when exactly one global row exists and it has a non-empty Data2.
     If (evdrDic IsNot Nothing AndAlso evdrDic.Count = 1 AndAlso (Not String.IsNullOrEmpty(evdrDic.Item("-1").Data2))) Then
-      Dim arr() As String = evdrDic.Item("-1").Data2.Split(CChar(","))
+      Dim arr() As String = evdrDic.Item("-1").Data2.Split(","c)
       For Each schoolidStr As String In arr
         If (Not String.IsNullOrEmpty(schoolidStr)) Then
           ' CInt throws on a non-numeric entry. Ids with no matching school are ignored.
@@ -608,7 +608,7 @@ Friend NotInheritable Class StoredProcedures
     ' The row is looked up by the school id as text, matching the KeyValue written by the
     ' classroom save.
     If (evdrDic IsNot Nothing AndAlso evdrDic.ContainsKey(schoolIdStr) AndAlso (Not String.IsNullOrEmpty(evdrDic.Item(schoolIdStr).Data2))) Then
-      Dim arr() As String = evdrDic.Item(schoolIdStr).Data2.Split(CChar(","))
+      Dim arr() As String = evdrDic.Item(schoolIdStr).Data2.Split(","c)
       For Each workAreaIdStr As String In arr
         If (Not String.IsNullOrEmpty(workAreaIdStr)) Then
           Dim itm As ClassroomInfoShort = retList.Find(Function(x) x.WorkAreaId = CInt(workAreaIdStr))

@@ -64,7 +64,8 @@ Friend NotInheritable Class UploadHelper
 				Dim smp As New StreamMimePart()
 
 				If String.IsNullOrEmpty(file.FieldName) Then
-					file.FieldName = "file" & Math.Max(Threading.Interlocked.Increment(unnamedFileCount), unnamedFileCount - 1)
+					unnamedFileCount += 1
+					file.FieldName = "file" & unnamedFileCount
 				End If
 
 				smp.Headers("Content-Disposition") = "form-data; name=""" & file.FieldName & """; filename=""" & file.FileName & """"
@@ -90,7 +91,7 @@ Friend NotInheritable Class UploadHelper
 			req.ContentLength = contentLength + closingBoundary.Length
 
 			Dim buffer As Byte() = New Byte(8191) {}
-			Dim dashes As Byte() = Encoding.UTF8.GetBytes(vbCrLf)
+			Dim lineBreak As Byte() = Encoding.UTF8.GetBytes(vbCrLf)
 
 			Using stream As Stream = req.GetRequestStream()
 
@@ -112,7 +113,7 @@ Friend NotInheritable Class UploadHelper
 
 					mp.Data.Dispose()
 
-					stream.Write(dashes, 0, dashes.Length)
+					stream.Write(lineBreak, 0, lineBreak.Length)
 				Next mp
 
 				stream.Write(closingBoundary, 0, closingBoundary.Length)

@@ -72,9 +72,7 @@ Public Class frmSchools
     End Sub
 
     Private Function GetSchoolList() As BindingList(Of SchoolInfoShort)
-        Dim _tempList = StoredProcedures.GetAllSchoolsList()
-        Dim _saveList = New BindingList(Of SchoolInfoShort)(_tempList)
-        Return _saveList
+        Return New BindingList(Of SchoolInfoShort)(StoredProcedures.GetAllSchoolsList())
     End Function
 
     Private Sub SaveAll()
