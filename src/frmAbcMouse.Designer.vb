@@ -39,14 +39,14 @@ Partial Class frmAbcMouse
         Me.lblUserInfo = New System.Windows.Forms.Label()
         Me.btnSchools = New System.Windows.Forms.Button()
         Me.btnTracking = New System.Windows.Forms.Button()
-        Me.PictureBox2 = New System.Windows.Forms.PictureBox()
+        Me.picAbcMouse = New System.Windows.Forms.PictureBox()
         Me.btnTransmit = New System.Windows.Forms.Button()
         Me.btnNotepad = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
         Me.lblTransmitForSchool = New System.Windows.Forms.Label()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnClassrooms = New System.Windows.Forms.Button()
         Me.lblBack1 = New System.Windows.Forms.Label()
-        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.picAbcMouse, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'ProgBar1
@@ -209,15 +209,15 @@ Partial Class frmAbcMouse
         Me.btnTracking.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
         Me.btnTracking.UseVisualStyleBackColor = True
         '
-        'PictureBox2
+        'picAbcMouse
         '
-        Me.PictureBox2.Image = My.Resources.Resources.ABCMouse
-        Me.PictureBox2.Location = New System.Drawing.Point(399, 43)
-        Me.PictureBox2.Name = "PictureBox2"
-        Me.PictureBox2.Size = New System.Drawing.Size(193, 262)
-        Me.PictureBox2.SizeMode = System.Windows.Forms.PictureBoxSizeMode.AutoSize
-        Me.PictureBox2.TabIndex = 14
-        Me.PictureBox2.TabStop = False
+        Me.picAbcMouse.Image = My.Resources.Resources.ABCMouse
+        Me.picAbcMouse.Location = New System.Drawing.Point(399, 43)
+        Me.picAbcMouse.Name = "picAbcMouse"
+        Me.picAbcMouse.Size = New System.Drawing.Size(193, 262)
+        Me.picAbcMouse.SizeMode = System.Windows.Forms.PictureBoxSizeMode.AutoSize
+        Me.picAbcMouse.TabIndex = 14
+        Me.picAbcMouse.TabStop = False
         '
         'btnTransmit
         '
@@ -263,17 +263,17 @@ Partial Class frmAbcMouse
         Me.lblTransmitForSchool.TabIndex = 20
         Me.lblTransmitForSchool.Text = "For:"
         '
-        'Button1
+        'btnClassrooms
         '
-        Me.Button1.Image = My.Resources.Resources.School_24
-        Me.Button1.Location = New System.Drawing.Point(363, 319)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(74, 62)
-        Me.Button1.TabIndex = 21
-        Me.Button1.Text = "Classrooms"
-        Me.Button1.TextAlign = System.Drawing.ContentAlignment.BottomCenter
-        Me.Button1.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnClassrooms.Image = My.Resources.Resources.School_24
+        Me.btnClassrooms.Location = New System.Drawing.Point(363, 319)
+        Me.btnClassrooms.Name = "btnClassrooms"
+        Me.btnClassrooms.Size = New System.Drawing.Size(74, 62)
+        Me.btnClassrooms.TabIndex = 21
+        Me.btnClassrooms.Text = "Classrooms"
+        Me.btnClassrooms.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.btnClassrooms.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        Me.btnClassrooms.UseVisualStyleBackColor = True
         '
         'lblBack1
         '
@@ -289,7 +289,7 @@ Partial Class frmAbcMouse
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.ClientSize = New System.Drawing.Size(609, 391)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.btnClassrooms)
         Me.Controls.Add(Me.lblTransmitForSchool)
         Me.Controls.Add(Me.btnSchools)
         Me.Controls.Add(Me.btnTracking)
@@ -301,7 +301,7 @@ Partial Class frmAbcMouse
         Me.Controls.Add(Me.lblZalnevelSchool)
         Me.Controls.Add(Me.linkKotMainEntryPoint)
         Me.Controls.Add(Me.linkKotLoginHelp)
-        Me.Controls.Add(Me.PictureBox2)
+        Me.Controls.Add(Me.picAbcMouse)
         Me.Controls.Add(Me.lblBack3)
         Me.Controls.Add(Me.ProgBar1)
         Me.Controls.Add(Me.lblUserName)
@@ -322,7 +322,7 @@ Partial Class frmAbcMouse
         Me.Name = "frmAbcMouse"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Zalnevel - ABC Mouse - Connector"
-        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.picAbcMouse, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -339,7 +339,7 @@ Partial Class frmAbcMouse
     Friend WithEvents lblBack2 As System.Windows.Forms.Label
     Friend WithEvents linkKotMainEntryPoint As System.Windows.Forms.LinkLabel
     Friend WithEvents linkKotLoginHelp As System.Windows.Forms.LinkLabel
-    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents picAbcMouse As System.Windows.Forms.PictureBox
     Friend WithEvents lblBack3 As System.Windows.Forms.Label
     Friend WithEvents lblZalnevelSchool As System.Windows.Forms.Label
     Friend WithEvents lblDbVersionInfo As System.Windows.Forms.Label
@@ -348,6 +348,6 @@ Partial Class frmAbcMouse
     Friend WithEvents btnTracking As System.Windows.Forms.Button
     Friend WithEvents btnSchools As System.Windows.Forms.Button
     Friend WithEvents lblTransmitForSchool As System.Windows.Forms.Label
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnClassrooms As System.Windows.Forms.Button
     Friend WithEvents lblBack1 As System.Windows.Forms.Label
 End Class

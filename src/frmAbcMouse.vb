@@ -546,7 +546,7 @@ Public Class frmAbcMouse
         Me.IsAnySchoolSelected()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub btnClassrooms_Click(sender As Object, e As EventArgs) Handles btnClassrooms.Click
         Using f As New frmClassrooms(AbcShared.SchoolInfo.SchoolId, AbcShared.SchoolInfo.SchoolName)
             f.ShowDialog(Me)
         End Using

@@ -23,9 +23,9 @@ Partial Class frmTracking
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.btnCancel = New System.Windows.Forms.Button()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblInfo = New System.Windows.Forms.Label()
         Me.cmbTracking = New System.Windows.Forms.ComboBox()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.lblChooseTrackingItem = New System.Windows.Forms.Label()
         Me.SuspendLayout()
         '
         'btnCancel
@@ -40,17 +40,17 @@ Partial Class frmTracking
         Me.btnCancel.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
         Me.btnCancel.UseVisualStyleBackColor = True
         '
-        'Label1
+        'lblInfo
         '
-        Me.Label1.BackColor = System.Drawing.SystemColors.Info
-        Me.Label1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
-        Me.Label1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Label1.Location = New System.Drawing.Point(12, 9)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Padding = New System.Windows.Forms.Padding(3)
-        Me.Label1.Size = New System.Drawing.Size(511, 99)
-        Me.Label1.TabIndex = 16
-        Me.Label1.Text = "Text in code"
+        Me.lblInfo.BackColor = System.Drawing.SystemColors.Info
+        Me.lblInfo.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.lblInfo.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblInfo.Location = New System.Drawing.Point(12, 9)
+        Me.lblInfo.Name = "lblInfo"
+        Me.lblInfo.Padding = New System.Windows.Forms.Padding(3)
+        Me.lblInfo.Size = New System.Drawing.Size(511, 99)
+        Me.lblInfo.TabIndex = 16
+        Me.lblInfo.Text = "Text in code"
         '
         'cmbTracking
         '
@@ -61,14 +61,14 @@ Partial Class frmTracking
         Me.cmbTracking.Size = New System.Drawing.Size(390, 21)
         Me.cmbTracking.TabIndex = 17
         '
-        'Label2
+        'lblChooseTrackingItem
         '
-        Me.Label2.AutoSize = True
-        Me.Label2.Location = New System.Drawing.Point(40, 130)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(120, 13)
-        Me.Label2.TabIndex = 18
-        Me.Label2.Text = "Choose a Tracking Item"
+        Me.lblChooseTrackingItem.AutoSize = True
+        Me.lblChooseTrackingItem.Location = New System.Drawing.Point(40, 130)
+        Me.lblChooseTrackingItem.Name = "lblChooseTrackingItem"
+        Me.lblChooseTrackingItem.Size = New System.Drawing.Size(120, 13)
+        Me.lblChooseTrackingItem.TabIndex = 18
+        Me.lblChooseTrackingItem.Text = "Choose a Tracking Item"
         '
         'frmTracking
         '
@@ -76,9 +76,9 @@ Partial Class frmTracking
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(535, 249)
         Me.ControlBox = False
-        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.lblChooseTrackingItem)
         Me.Controls.Add(Me.cmbTracking)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblInfo)
         Me.Controls.Add(Me.btnCancel)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.MaximizeBox = False
@@ -92,7 +92,7 @@ Partial Class frmTracking
 
     End Sub
     Friend WithEvents btnCancel As System.Windows.Forms.Button
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblInfo As System.Windows.Forms.Label
     Friend WithEvents cmbTracking As System.Windows.Forms.ComboBox
-    Friend WithEvents Label2 As Label
+    Friend WithEvents lblChooseTrackingItem As Label
 End Class

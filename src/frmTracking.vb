@@ -44,7 +44,7 @@ Public Class frmTracking
         Me.Cursor = Cursors.WaitCursor
         Try
             Dim text As String = "Choose a Tracking Category and Item that you can use to exclude children from the data transmission. You must apply the tracking item to each individual child that you want to exclude. If a child is excluded there will be no information in the transmission for that child. If all the children in a given account are excluded there will be no Account\Relationship information in the transmission."
-            Label1.Text = text
+            lblInfo.Text = text
 
             Dim i As Integer = 0
             Dim occurance As Integer = -1
