@@ -1,5 +1,5 @@
 ''' <summary>
-''' This class is declared in AbcMouse, not AbcMouse.DataTypes, despite its folder.
+''' This class is declared in AbcMouse, not AbcMouse.DataTypes.
 ''' </summary>
 Public Class ClassroomInfoShort
 

@@ -139,26 +139,26 @@ Public Class frmAbcMouse
 
     Private Sub frmAbcMouse_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         Dim bbColor As Color = Color.FromKnownColor(KnownColor.Control) ' SystemColors.Control 
-        Dim darkBlue As Color = Color.FromArgb(37, 121, 225)
-        Dim lighterBlue As Color = Color.FromArgb(5, 51, 108)
+        Dim lightBlue As Color = Color.FromArgb(37, 121, 225)
+        Dim darkBlue As Color = Color.FromArgb(5, 51, 108)
 
         Me.BackColor = bbColor
 
-        Me.lblBack1.BackColor = lighterBlue
-        Me.lblBack2.BackColor = darkBlue
-        Me.lblBack3.BackColor = lighterBlue
+        Me.lblBack1.BackColor = darkBlue
+        Me.lblBack2.BackColor = lightBlue
+        Me.lblBack3.BackColor = darkBlue
         Me.lblZalnevelSchool.BackColor = bbColor
-        Me.lblUserName.BackColor = darkBlue
-        Me.lblPassword.BackColor = darkBlue
-        Me.lblProgBar.BackColor = darkBlue
-        lblTransmitForSchool.BackColor = darkBlue
+        Me.lblUserName.BackColor = lightBlue
+        Me.lblPassword.BackColor = lightBlue
+        Me.lblProgBar.BackColor = lightBlue
+        lblTransmitForSchool.BackColor = lightBlue
 
         Me.lblUserName.ForeColor = Color.White
         Me.lblPassword.ForeColor = Color.White
         Me.lblProgBar.ForeColor = Color.White
         Me.lblTransmitForSchool.ForeColor = Color.White
-        Me.linkKotMainEntryPoint.BackColor = darkBlue
-        Me.linkKotLoginHelp.BackColor = darkBlue
+        Me.linkKotMainEntryPoint.BackColor = lightBlue
+        Me.linkKotLoginHelp.BackColor = lightBlue
         Me.linkKotMainEntryPoint.LinkColor = Color.White
         Me.linkKotLoginHelp.LinkColor = Color.White
         Me.linkKotMainEntryPoint.ActiveLinkColor = bbColor
@@ -519,13 +519,13 @@ Public Class frmAbcMouse
             If f.DialogResult = DialogResult.OK Then
                 ' Get and useful option updates on return from the form
                 ' Image checkboxes are not updated until form returns. bypass that buggy behavior.
-                Dim theTpTrackingItems As AbcKotTrackingItemId = f.TrackingItemId
+                Dim theTrackingItemId As AbcKotTrackingItemId = f.TrackingItemId
 
                 'Save Tracking Items per school
                 Me.Cursor = Cursors.WaitCursor
 
                 Try
-                    StoredProcedures.SaveAbcMouseChildTrackingItemId(AbcShared.SchoolInfo.SchoolId, theTpTrackingItems)
+                    StoredProcedures.SaveAbcMouseChildTrackingItemId(AbcShared.SchoolInfo.SchoolId, theTrackingItemId)
                     AbcShared.AbcKotChildTrackingID = StoredProcedures.GetAbcMouseChildTrackingItemId(AbcShared.SchoolInfo.SchoolId)
                 Catch ex As Exception
                     Me.Cursor = Cursors.Default

@@ -114,13 +114,13 @@ Public Class frmClassrooms
     If _classroomsList Is Nothing OrElse _selectedClassrooms Is Nothing Then
       Return False
     Else
-      For Each demoInfo In _classroomsList
+      For Each classroom In _classroomsList
         Dim selectedRecord As ClassroomInfoShort
         ' Rows are matched by WorkAreaId; a row missing from the saved snapshot never counts as a
         ' change.
-        selectedRecord = _selectedClassrooms.Find(Function(x) x.WorkAreaId = demoInfo.WorkAreaId)
+        selectedRecord = _selectedClassrooms.Find(Function(x) x.WorkAreaId = classroom.WorkAreaId)
         If selectedRecord IsNot Nothing Then
-          If selectedRecord.IsSelected <> demoInfo.IsSelected Then
+          If selectedRecord.IsSelected <> classroom.IsSelected Then
             Return True
           End If
         End If

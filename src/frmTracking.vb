@@ -46,27 +46,25 @@ Public Class frmTracking
             Dim text As String = "Choose a Tracking Category and Item that you can use to exclude children from the data transmission. You must apply the tracking item to each individual child that you want to exclude. If a child is excluded there will be no information in the transmission for that child. If all the children in a given account are excluded there will be no Account\Relationship information in the transmission."
             lblInfo.Text = text
 
-            Dim i As Integer = 0
-            Dim occurance As Integer = -1
+            Dim occurrence As Integer = -1
             Dim dt As DataTable = StoredProcedures.GetTrackingItemsForSchool(_SchoolId)
             If dt IsNot Nothing Then
                 For j As Integer = 0 To dt.Rows.Count - 1
                     Dim li As New BasicItem(dt.Rows(j)("Description").ToString(), CInt(dt.Rows(j)("TrackingItemId")))
                     cmbTracking.Items.Add(li)
-                    ' occurance stays -1 when the earlier item is missing. i tracks j, so it is
-                    ' the combo index.
+                    ' occurrence stays -1 when the earlier item is missing. j is also the combo
+                    ' index.
                     If li.ItemID = _trackingId.AsLoadedTrackingItemId Then
-                        occurance = i
+                        occurrence = j
                     End If
-                    i += 1
                 Next
                 If cmbTracking.Items.Count Then
                     ' A loaded id of -1 means there was no earlier choice, so no warning is shown
                     ' and index -1 leaves nothing selected.
-                    If _trackingId.AsLoadedTrackingItemId <> -1 And occurance = -1 Then
+                    If _trackingId.AsLoadedTrackingItemId <> -1 And occurrence = -1 Then
                         MessageBox.Show(Me, "Unable to find previously chosen Tracking Item. Maybe it's no longer Exposed, Active or has been Deleted?", "Tracking", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Else
-                        cmbTracking.SelectedIndex = occurance
+                        cmbTracking.SelectedIndex = occurrence
                     End If
                 End If
             End If
