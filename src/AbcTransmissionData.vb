@@ -98,8 +98,7 @@ Friend NotInheritable Class AbcTransmissionData
             ' DirectCast needs WorkAreaID to come back as an Integer. Any other type throws
             ' InvalidCastException.
             If _uniquePrimaryClassroomIDs.Contains(DirectCast(dtClassrooms.Rows(i)("WorkAreaID"), Integer)) Then
-                ' The ID's text, between commas, is searched for in the filter string.
-                If _classroomIdsFilter.IndexOf("," & dtClassrooms.Rows(i)("WorkAreaID").ToString() & ",", StringComparison.Ordinal) > -1 Then
+                If IsInClassroomFilter(dtClassrooms.Rows(i)("WorkAreaID").ToString()) Then
                     _sb.AppendFormat(
                         ROW_TEMPLATE,
                         _delimiter,
@@ -123,7 +122,7 @@ Friend NotInheritable Class AbcTransmissionData
 
         For i = 0 To dtClassrooms.Rows.Count - 1
             If _uniquePrimaryClassroomIDs.Contains(DirectCast(dtClassrooms.Rows(i)("WorkAreaID"), Integer)) Then
-                If _classroomIdsFilter.IndexOf("," & dtClassrooms.Rows(i)("WorkAreaID").ToString() & ",", StringComparison.Ordinal) > -1 Then
+                If IsInClassroomFilter(dtClassrooms.Rows(i)("WorkAreaID").ToString()) Then
                     _sb.AppendFormat(
                         ROW_TEMPLATE,
                         _delimiter,
@@ -147,7 +146,7 @@ Friend NotInheritable Class AbcTransmissionData
         For Each childId In dictStudents.Keys
             ' Children with no primary classroom (zero or less) are left out.
             If dictStudents(childId).PrimaryClassroomID > 0 Then
-                If _classroomIdsFilter.IndexOf("," & dictStudents(childId).PrimaryClassroomID.ToString() & ",", StringComparison.Ordinal) > -1 Then
+                If IsInClassroomFilter(dictStudents(childId).PrimaryClassroomID.ToString()) Then
                     _sb.AppendFormat(
                         ROW_TEMPLATE,
                         _delimiter,
@@ -173,6 +172,14 @@ Friend NotInheritable Class AbcTransmissionData
         Return String.Concat(_bamId.ToString(), id)
     End Function
 
+
+    ''' <summary>
+    ''' The ID's text, between commas, is searched for in the filter string, so only a whole ID in
+    ''' the list matches.
+    ''' </summary>
+    Private Function IsInClassroomFilter(ByVal classroomId As String) As Boolean
+        Return _classroomIdsFilter.IndexOf("," & classroomId & ",", StringComparison.Ordinal) > -1
+    End Function
 
     Private Function MakeTeacherUserName(ByVal classroomName As String, ByVal classroomId As String) As String
         Dim result As String = String.Empty
